@@ -92,7 +92,7 @@ Namespace Global.System.Data.OleDb
         Public Property SelectCommand As OleDbCommand
 
         Public Function Fill(ByVal dataSet As DataSet) As Integer
-            Using adapter As New SqliteDataAdapter(SelectCommand.PrikazSQLite())
+            Using prikaz As SqliteCommand = SelectCommand.PrikazSQLite(), adapter As New SqliteDataAdapter(prikaz)
                 Return adapter.Fill(dataSet)
             End Using
         End Function
