@@ -45,9 +45,11 @@ Public Class Moje_pripojeni
 
         If Len(JmenoDatabaze) < 1 Then
             MsgBox("Špatné jmeno databaze nebo databaze neexzistuje")
+            Exit Sub
         End If
         If Len(vSQL) < 1 Then
             MsgBox("Není zadán SQL dotaz")
+            Exit Sub
         End If
         ' vytvoření připojení k databazi
         OleDbConnection1.ConnectionString = dbProvider
@@ -59,9 +61,12 @@ Public Class Moje_pripojeni
 
         OleDbDataAdapter1.SelectCommand = OleDbCommand1
         'naplnění dataadapteru daty z databaze
-        OleDbDataAdapter1.Fill(mDataSet)
-        ' zavření připojení a uvolnění zdrojů
-        OleDbConnection1.Close()
+        Try
+            OleDbDataAdapter1.Fill(mDataSet)
+        Finally
+            ' zavření připojení a uvolnění zdrojů
+            OleDbConnection1.Close()
+        End Try
 
     End Sub
     'přiřazení SQL příkazu v propertiesu
@@ -122,6 +127,10 @@ Public Class Moje_pripojeni
                 P(Y) = Str(Hodnota(Y))
                 vsqlstring = vsqlstring & "?" & " ,"
                 parametry.Add(Hodnota(Y))
+            ElseIf TypeOf Hodnota(Y) Is Decimal Or TypeOf Hodnota(Y) Is Date Or TypeOf Hodnota(Y) Is DBNull Then
+                'desetinné číslo, datum a DBNull jako hodnota, ne jako text podle národního nastavení
+                vsqlstring = vsqlstring & "?" & " ,"
+                parametry.Add(Hodnota(Y))
             Else
                 P(Y) = CType(Hodnota(Y), String)
                 vsqlstring = vsqlstring & "?" & " ,"
@@ -137,9 +146,11 @@ Public Class Moje_pripojeni
             OleDbCommand4.Parameters.AddWithValue("?", parametr)
         Next
         OleDbCommand4.Connection.Open()
-        OleDbCommand4.ExecuteNonQuery()
-
-        OleDbConnection1.Close()
+        Try
+            OleDbCommand4.ExecuteNonQuery()
+        Finally
+            OleDbConnection1.Close()
+        End Try
     End Sub
     'provedení zadaného SQL příkazu nad databazí
     Public Shared Sub VlozRadek(ByVal JmenoDatabaze As String, ByVal SQL As String)
@@ -163,9 +174,11 @@ Public Class Moje_pripojeni
         Dim vSQL As String = SQL
         Dim OleDbCommand2 As OleDbCommand = New OleDbCommand(vSQL, OleDbConnection2)
         OleDbCommand2.Connection.Open()
-        OleDbCommand2.ExecuteNonQuery()
-
-        OleDbConnection2.Close()
+        Try
+            OleDbCommand2.ExecuteNonQuery()
+        Finally
+            OleDbConnection2.Close()
+        End Try
     End Sub
     Public Sub Update(ByVal JmenoDatabaze As String, ByVal SQL As String)
         VlozRadek(JmenoDatabaze, SQL)
@@ -193,9 +206,11 @@ Public Class Moje_pripojeni
         Dim vSQL As String = "DELETE " & Tabulka1 & ".* FROM " & Tabulka1 & " ;"
         Dim OleDbCommand2 As OleDbCommand = New OleDbCommand(vSQL, OleDbConnection2)
         OleDbCommand2.Connection.Open()
-        OleDbCommand2.ExecuteNonQuery()
-
-        OleDbConnection2.Close()
+        Try
+            OleDbCommand2.ExecuteNonQuery()
+        Finally
+            OleDbConnection2.Close()
+        End Try
     End Sub
     'zrušení tabulky
     Public Sub OdstranTabulku(ByVal JmenoDatabaze As String, ByVal Tabulka1 As String)
@@ -219,9 +234,11 @@ Public Class Moje_pripojeni
         Dim vSQL As String = "Drop table " & Tabulka1 & ";"
         Dim OleDbCommand2 As OleDbCommand = New OleDbCommand(vSQL, OleDbConnection2)
         OleDbCommand2.Connection.Open()
-        OleDbCommand2.ExecuteNonQuery()
-
-        OleDbConnection2.Close()
+        Try
+            OleDbCommand2.ExecuteNonQuery()
+        Finally
+            OleDbConnection2.Close()
+        End Try
     End Sub
     'vytvoří tabulku pouzívá se u creat table
     Public Sub VytvorTabulku(ByVal JmenoDatabaze As String, ByVal SQL As String)
