@@ -82,7 +82,7 @@ Public Class Moje_pripojeni
     End Property
     'vložení řádku s předanými hodnotami do tabulky
     Public Shared Sub VlozRadek(ByVal JmenoDatabaze As String, ByVal Tabulka1 As String, ByVal ParamArray Hodnota() As Object)
-        Dim test As Integer
+        Dim pocet As Integer
         Dim dbProvider As String = _
          "Provider=Microsoft.Jet.OLEDB.4.0;Password=""""" & ";User ID=" & "Admin" & ";Data Source=" & JmenoDatabaze & ";Mode=Share Deny None;Extended Properties="""";" & _
          "Jet OLEDB:System database="""";" & _
@@ -104,18 +104,18 @@ Public Class Moje_pripojeni
         Dim typ() As String
         Dim parametry As New List(Of Object)
         Try
-            While Not Hodnota(test) Is Nothing
-                test += 1
+            While Not Hodnota(pocet) Is Nothing
+                pocet += 1
             End While
         Catch ex As Exception
         End Try
 
-        ReDim Preserve P(test + 1)
+        ReDim Preserve P(pocet + 1)
 
-        ReDim Preserve typ(test + 1)
+        ReDim Preserve typ(pocet + 1)
         Dim vsqlstring As String = "INSERT INTO " & Tabulka1 & " values ("
 
-        For Y As Integer = 0 To test - 1
+        For Y As Integer = 0 To pocet - 1
             typ(Y) = Hodnota(Y).GetType.ToString
 
             If Hodnota(Y).GetType.ToString = "System.Int32" _
@@ -248,23 +248,23 @@ Public Class Moje_pripojeni
     'vytvoření kolekce se jmenama všech tabulek v databazi
     Public Sub JmenaTabulek(ByVal JmenoDatabase As String, ByRef Tabulky As Collection)
         Dim i As Integer
-        Dim dbsNorthwind As DAO.Database
+        Dim dbsDatabaze As DAO.Database
         Dim dbEngine As DAO.DBEngine
 
         dbEngine = New DAO.DBEngine()
-        dbsNorthwind = dbEngine.OpenDatabase(JmenoDatabase)
+        dbsDatabaze = dbEngine.OpenDatabase(JmenoDatabase)
 
         ' Enumerate the tables in the database.
-        For i = 0 To dbsNorthwind.TableDefs.Count - 1
+        For i = 0 To dbsDatabaze.TableDefs.Count - 1
 
-            If dbsNorthwind.TableDefs(i).Name.StartsWith("MSys") = False Then
-                Tabulky.Add(dbsNorthwind.TableDefs(i).Name)
+            If dbsDatabaze.TableDefs(i).Name.StartsWith("MSys") = False Then
+                Tabulky.Add(dbsDatabaze.TableDefs(i).Name)
             End If
 
         Next
 
-        dbsNorthwind.Close()
-        dbsNorthwind = Nothing
+        dbsDatabaze.Close()
+        dbsDatabaze = Nothing
         dbEngine = Nothing
     End Sub
 End Class
