@@ -100,8 +100,6 @@ Public Class Moje_pripojeni
          "Jet OLEDB:SFP=False"
         Dim OleDbConnection1 As OleDbConnection = New OleDbConnection(dbProvider)
 
-        Dim P() As String
-        Dim typ() As String
         Dim parametry As New List(Of Object)
         Try
             While Not Hodnota(pocet) Is Nothing
@@ -110,21 +108,15 @@ Public Class Moje_pripojeni
         Catch ex As Exception
         End Try
 
-        ReDim Preserve P(pocet + 1)
-
-        ReDim Preserve typ(pocet + 1)
         Dim vsqlstring As String = "INSERT INTO " & Tabulka1 & " values ("
 
         For Y As Integer = 0 To pocet - 1
-            typ(Y) = Hodnota(Y).GetType.ToString
-
             If Hodnota(Y).GetType.ToString = "System.Int32" _
             Or Hodnota(Y).GetType.ToString = "System.Single" _
             Or Hodnota(Y).GetType.ToString = "System.Int16" _
             Or Hodnota(Y).GetType.ToString = "System.Int64" _
             Or Hodnota(Y).GetType.ToString = "System.Double" _
                     Then
-                P(Y) = Str(Hodnota(Y))
                 vsqlstring = vsqlstring & "?" & " ,"
                 parametry.Add(Hodnota(Y))
             ElseIf TypeOf Hodnota(Y) Is Decimal Or TypeOf Hodnota(Y) Is Date Or TypeOf Hodnota(Y) Is DBNull Then
@@ -132,16 +124,12 @@ Public Class Moje_pripojeni
                 vsqlstring = vsqlstring & "?" & " ,"
                 parametry.Add(Hodnota(Y))
             Else
-                P(Y) = CType(Hodnota(Y), String)
                 vsqlstring = vsqlstring & "?" & " ,"
-                parametry.Add(P(Y))
+                parametry.Add(CType(Hodnota(Y), String))
             End If
         Next
         vsqlstring = vsqlstring.Substring(0, vsqlstring.Length - 1) & " );"
-        Dim vSQL As String = vsqlstring
-
-
-        Dim OleDbCommand4 As OleDbCommand = New OleDbCommand(vSQL, OleDbConnection1)
+        Dim OleDbCommand4 As OleDbCommand = New OleDbCommand(vsqlstring, OleDbConnection1)
         For Each parametr As Object In parametry
             OleDbCommand4.Parameters.AddWithValue("?", parametr)
         Next
@@ -171,8 +159,7 @@ Public Class Moje_pripojeni
          "Jet OLEDB:SFP=False"
         Dim OleDbConnection2 As OleDbConnection = New OleDbConnection(dbProvider)
 
-        Dim vSQL As String = SQL
-        Dim OleDbCommand2 As OleDbCommand = New OleDbCommand(vSQL, OleDbConnection2)
+        Dim OleDbCommand2 As OleDbCommand = New OleDbCommand(SQL, OleDbConnection2)
         OleDbCommand2.Connection.Open()
         Try
             OleDbCommand2.ExecuteNonQuery()
